@@ -31,9 +31,9 @@ Public Class spawner
         _menuPool = New MenuPool()
         Try
             ' A read failure skips the rest of menu building and is only reported.
-            Dim reader As New BTEFormatReader(list, parameters)
             csMenu = New UIMenu("Car Spawner", "~b~ADD-ON VEHICLES")
             _menuPool.Add(csMenu)
+            Dim reader As New BTEFormatReader(list, parameters)
 
             Dim menuItem As UIMenuItem
             For i As Integer = 0 To reader.Count - 1
