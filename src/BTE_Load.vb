@@ -82,11 +82,6 @@ Public Class BTEFormatReader
         End Get
     End Property
 
-    Private Shared Function InlineAssignHelper(Of T)(ByRef target As T, value As T) As T
-        target = value
-        Return value
-    End Function
-
 End Class
 
 Public Class Line
