@@ -110,8 +110,8 @@ Public Class spawner
 
     End Sub
 
-    Protected Overrides Sub Dispose(A_0 As Boolean)
-        If A_0 Then
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing Then
         End If
     End Sub
 

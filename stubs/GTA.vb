@@ -17,7 +17,7 @@ Namespace GTA
             RaiseEvent KeyDown(Me, e)
         End Sub
 
-        Protected Overridable Sub Dispose(A_0 As Boolean)
+        Protected Overridable Sub Dispose(disposing As Boolean)
         End Sub
     End Class
 
