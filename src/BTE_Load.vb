@@ -26,7 +26,7 @@ Public Class BTEFormatReader
 
         Using reader As New System.IO.StreamReader(filePath)
             Dim currentLine As String
-            Dim columns As String() = New String(4095) {}
+            Dim columns As String()
 
             Dim line As Line
             Dim formattedInput As String
